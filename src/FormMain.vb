@@ -23,6 +23,18 @@ Public Partial Class FormMain
   End Sub
 
 #Region "Ui Event"
+  Private Sub Me_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
+    Try
+      AddHandler Me.MouseWheel, AddressOf Me_MouseWheel
+      AddHandler SystemEvents.PowerModeChanged, AddressOf _SysResume
+      ' The hook watchdog runs while the ring, which has its own check, is off.
+      _TimChk.Enabled = Not _RqRing
+      _SetTopMost()
+    Catch ex As Exception
+      _LogOut(ex)
+    End Try
+  End Sub
+
   Private Sub Me_MouseWheel(sender As Object, e As MouseEventArgs)
     Try
       Dim _He As HandledMouseEventArgs = CType(e, HandledMouseEventArgs)
@@ -170,7 +182,7 @@ Public Partial Class FormMain
 
 #End Region
 #Region "Rtn"
-  Private Sub __Tim_Exp_Tick(ByVal sender As Object, ByVal e As EventArgs)
+  Friend Sub __Tim_Exp_Tick(ByVal sender As Object, ByVal e As EventArgs)
     Try
       Dim _MI As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
       ' sender is the menu item to preview under. A .lnk is resolved to its target first, so the
@@ -308,6 +320,36 @@ Public Partial Class FormMain
           _FormRing._Tim_Rev.Start()
           _TimRingCall.Start()
         End If
+      End If
+    Catch ex As Exception
+      _LogOut(ex)
+    End Try
+  End Sub
+
+  Private Sub _MH_RButtonDown(ByVal sender As Object, ByVal e As MyHookEventArgs)
+    Try
+      Me._NI.Icon = _NI_IconR
+      _InClk = True
+      _IsRBDn = True
+      _PrvClick = "R"
+      _RClickPoint = e.Point
+      _RCPBackPoint = e.Point
+      ' A press on a desktop icon is held back, and so is its release, which opens the icon menu;
+      ' any other press and its release pass.
+      _RBtnDn = Not (e.ProcessPath.ToLower = "*desktop*" AndAlso e.IconPath <> "") OrElse _ThroughRB OrElse _ToDesktop OrElse _LDn OrElse _InShow
+      e.Handled = Not _RBtnDn
+    Catch ex As Exception
+      _LogOut(ex)
+    End Try
+  End Sub
+
+  Private Sub _MH_MouseMove(ByVal sender As Object, ByVal e As MyHookEventArgs)
+    Try
+      _HovPoint = e.Point
+      ' The ring follows the cursor, hidden over the programs in <No Ring Process>.
+      If _RqRing Then
+        _FormRing.Location = New Point(_HovPoint.X - CInt(_FormRing.Width / 2), _HovPoint.Y - CInt(_FormRing.Height / 2))
+        _FormRing.Visible = Not _NoRingList.Exists(Function(_S As String) String.Compare(_S, Path.GetFileName(e.ProcessPath), True) = 0)
       End If
     Catch ex As Exception
       _LogOut(ex)

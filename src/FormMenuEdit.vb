@@ -28,6 +28,7 @@ Public Class FormMenuEdit
                 _VMI._Text = _TB_Text.Text
                 _VMenuItemList1(_VMIIdx) = _VMI
                 _CurMI.Text = _TB_Text.Text
+                _WriteDB()
             End If
 
         Catch ex As Exception

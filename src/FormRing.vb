@@ -24,6 +24,18 @@ Partial Public Class FormRing
         AddHandler Me.Load, AddressOf Me_Load
     End Sub
 
+    Private Sub Me_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+
+        Try
+            ' The ring gets its shape and brush before it is first shown.
+            _MakeRing()
+
+        Catch ex As Exception
+            _LogOut(ex)
+        End Try
+
+    End Sub
+
     Private Sub Me_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged
 
         Try

@@ -47,10 +47,21 @@ Public Class _ToolStripPicture : Inherits ToolStripControlHost
     Private _Height As Integer
     Private _Size As System.Drawing.Size
 
-    Public ReadOnly Property PicSize() As Drawing.Size
+    Public Property PicSize() As Drawing.Size
         Get
             Return _Size
         End Get
+        Set(value As Drawing.Size)
+            ' The preview box takes the new size; a shown image is scaled to it again.
+            _Size = value
+            _Width = value.Width
+            _Height = value.Height
+            Me.Width = _Width
+            Me.Height = _Height
+            Me.OzPB.Width = _Width
+            Me.OzPB.Height = _Height
+            If _File IsNot Nothing Then SrcFile = _File
+        End Set
     End Property
 
     Public Property SrcFile As String
