@@ -40,6 +40,8 @@ Partial Module Module1
                 _SetInWork(False)
             Loop
 
+        Catch ex As ThreadAbortException
+            ' The program is ending while the worker waits.
         Catch ex As Exception
             _LogOut(ex)
         End Try
@@ -80,9 +82,6 @@ Partial Module Module1
             _ClrMenu()
 
             _AddTopMI("_MI_Tsk", "タスク", False)
-            If _RqSendTxt Then
-                _AddTopMI("_MI_CpTxt", "定型文", False)
-            End If
             _AddTopMI("_Sep_1", "-", False)
             _AddSubMI(_AddTopMI("_MI_DT", "デスクトップ", True), "_MI_DT")
             _AddSubMI(_AddTopMI("_MI_SM", "プログラム", True), "_MI_SM")
@@ -105,6 +104,7 @@ Partial Module Module1
 
             _MI2VMI(1)
             _WriteDB()
+            _AddCpTxtMI()
 
         Catch ex As Exception
             _LogOut(ex)
@@ -134,12 +134,26 @@ Partial Module Module1
     End Sub
 
     ''' <summary>
+    ''' The snippet menu follows the option, not the DB: while it is on, _MI_CpTxt stands after the
+    ''' task list, filled by _AdTask when the menu opens.
+    ''' </summary>
+    Private Sub _AddCpTxtMI()
+        Dim _MI As ToolStripMenuItem
+
+        If Not _RqSendTxt Then Exit Sub
+        _MI = New ToolStripMenuItem("定型文") With {.Name = "_MI_CpTxt", .Tag = "_MI_CpTxt"}
+        _MI_CopyText = _MI
+        _UI(New _Dlg(Sub() _FormMain._CMS1.Items.Insert(Math.Min(1, _FormMain._CMS1.Items.Count), _MI)))
+    End Sub
+
+    ''' <summary>
     ''' Empties _CMS1 and everything that mirrors it, so a rebuild does not add the menu twice.
     ''' </summary>
     Private Sub _ClrMenu()
         _TSIList.Clear()
         _VMenuItemList1.Clear()
         _DctMenuFile1.Clear()
+        _MI_CopyText = Nothing
         _UI(New _Dlg(AddressOf _FormMain._CMS1ClrDlg))
     End Sub
 
@@ -397,6 +411,7 @@ Partial Module Module1
                     Using _SLCMD As New SQLiteCommand("Select Name, Text, Tag, Image, IsSep, IsDir, IsLink, IsTop, IsDmy From Menu Order By Idx", _SLC), _DR As SQLiteDataReader = _SLCMD.ExecuteReader
                         Do While _DR.Read
                             _VMI = New _VMenuItem(_ChgStr(_DR(0)), _ChgStr(_DR(1)), _ChgStr(_DR(2)), Nothing, CBool(_DR(4)), CBool(_DR(5)), CBool(_DR(6)), CBool(_DR(7)), CBool(_DR(8)))
+                            If _VMI._Tag.Split("\"c)(0) = "_MI_CpTxt" Then Continue Do
                             If Not IsDBNull(_DR(3)) Then
                                 _VMI._Image = CType(_IC.ConvertFrom(CType(_DR(3), Byte())), Image)
                             End If
@@ -419,6 +434,7 @@ Partial Module Module1
             For Each _TSI In _TSIList
                 _UI(New _DlgMI(AddressOf _FormMain._CMS1AddDlg), _TSI)
             Next
+            _AddCpTxtMI()
 
         Catch ex As Exception
             _LogOut(ex)

@@ -538,7 +538,7 @@ Partial Module Module1
     Declare Function CreateWaitableTimer Lib "kernel32" _
        Alias "CreateWaitableTimerW" _
        (ByVal lpTimerAttributes As IntPtr, ByVal bManualReset As Boolean, _
-       ByVal lpTimerName As String) As IntPtr
+       <MarshalAs(UnmanagedType.LPWStr)> ByVal lpTimerName As String) As IntPtr
     Declare Function SetWaitableTimer Lib "kernel32" _
             (ByVal hTimer As IntPtr, ByRef pDueTime As Long, _
             ByVal lPeriod As Integer, ByVal pfnCompletionRoutine As IntPtr, _
