@@ -11,7 +11,8 @@ Partial Module Module1
     ''' <summary>
     ''' The worker: waits until _FormMain has its window (so settings are read and Invoke works),
     ''' builds the menu with _MakeCheck, then serves the rebuild requests that FormMenuEdit queues
-    ''' on _Q_MI and pulses on _LockObjQ, writing the DB after each one.
+    ''' on _Q_MI and pulses on _LockObjQ, writing the DB after each one. Menu items are made on the
+    ''' UI thread, where their drop-downs must be created.
     ''' </summary>
     Private Sub _BGW_MenuItem_DoWork(ByVal sender As Object, ByVal e As DoWorkEventArgs) Handles _BGW_MenuItem.DoWork
         Dim _Parm As _StrcParm
@@ -21,7 +22,7 @@ Partial Module Module1
                 Thread.Sleep(50)
             Loop
             _SetInWork(True)
-            _MakeCheck()
+            _UI(New _Dlg(AddressOf _MakeCheck))
             _SetInWork(False)
 
             Do Until _BGW_MenuItem.CancellationPending
@@ -31,7 +32,7 @@ Partial Module Module1
                     _Parm = _Q_MI.Dequeue
                 End SyncLock
                 _SetInWork(True)
-                _AddSubMI(_Parm)
+                _UI(New _Dlg(Sub() _AddSubMI(_Parm)))
                 If _ReMake Then
                     _ReMake = False
                     _IsDirty = False

@@ -82,4 +82,7 @@ unsigned WaitForSingleObject(void *h, int ms) {
     }
 }
 
+/* No DLL is ever loaded here. */
+BOOL FreeLibrary(void *module) { return 0; }
+
 BOOL CloseHandle(void *h) { TIMER *t = timer_of(h); if (!t) return 0; t->used = 0; return 1; }

@@ -42,7 +42,7 @@ Public Class JobTests
                 Assert.False(_First.HasExited)
                 Assert.False(File.Exists(Path.Combine(_App, "Err.log")))
             Finally
-                _First.Kill()
+                If Not _First.HasExited Then _First.Kill()
             End Try
         End Using
     End Sub
