@@ -4,7 +4,7 @@ Imports System.Threading
 ''' <summary>
 ''' One test a job of ../shared/GAPS.md, through the program's own code as it joins it.
 ''' </summary>
-Public Class JobTests
+Partial Public Class TalmeTiaTests
 
     Private Shared Function Rows(ByVal _Table As String) As Integer
         Using _C As New SQLiteConnection("Data Source=" & Path.Combine(Dir, "TalmeTia_Menu.sqlite")), _Cmd As New SQLiteCommand("Select Count(*) From " & _Table, _C)
@@ -310,7 +310,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J15_ExitEntryEndsTheProgram()
+    Public Sub Z15_ExitEntryEndsTheProgram()
         Run(Sub() _MI_Click(Item("_MI_Exit"), Mouse(MouseButtons.Left)))
         Assert.True(Ui._Thread.Join(5000))
         Assert.False(_FormMain._NI.Visible)

@@ -5,7 +5,8 @@ Imports System.Runtime.ExceptionServices
 <Assembly: TestCaseOrderer("TalmeTia.Tests.ByName", "TalmeTia.Tests")>
 
 ''' <summary>
-''' Tests run one by one in name order (J01 ... J15), since they share the program's module state.
+''' Tests run one by one in name order, since they share the program's module state; Z15 (exit)
+''' ends the program and so runs last.
 ''' </summary>
 Public Class ByName
     Implements Xunit.Sdk.ITestCaseOrderer
