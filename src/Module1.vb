@@ -1624,7 +1624,7 @@ ByVal uFlag As Integer) As Boolean
                     _MI_STM = New ToolStripMenuItem
                     _MI_STM.Name = "_MI_CpTxt_" & _I.ToString
                     _StrRd = _CpyStr(_I)
-                    ' Text from "## " on is a note and does not appear in the label.
+                    ' Text from "## " on is the text to send (送信文字列); the label shows the title before it.
                     If _StrRd.Contains("## ") Then
                         _StrRd = _StrRd.Substring(0, _StrRd.IndexOf("## "))
                     End If

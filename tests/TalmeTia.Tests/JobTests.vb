@@ -225,6 +225,12 @@ Partial Public Class TalmeTiaTests
                 Assert.Equal(4, _Lines.Length)
                 Assert.DoesNotContain("abcd", _Lines(1))
                 Assert.Equal("clip", _Lines(3))
+                Clipboard.SetText("more")
+                _AdTask()
+                _MI_Click_AdCopyText(_MI_CopyText.DropDownItems(1), Mouse(MouseButtons.Right))
+                Assert.True(_FormAdText.Visible)
+                Assert.Equal("more", _FormAdText._TB_AddText.Text)
+                _FormAdText.Hide()
 
                 Using _F As New Form, _TB As New TextBox With {.Multiline = True, .Dock = DockStyle.Fill}
                     _F.Controls.Add(_TB)
