@@ -232,17 +232,8 @@ Partial Public Class TalmeTiaTests
                 Assert.Equal("more", _FormAdText._TB_AddText.Text)
                 _FormAdText.Hide()
 
-                Using _F As New Form, _TB As New TextBox With {.Multiline = True, .Dock = DockStyle.Fill}
-                    _F.Controls.Add(_TB)
-                    _F.Show()
-                    _F.Activate()
-                    ' The window manager activates the form in its own time.
-                    For _I As Integer = 1 To 100
-                        If Form.ActiveForm Is _F Then Exit For
-                        Application.DoEvents()
-                        Thread.Sleep(20)
-                    Next
-                    _TB.Focus()
+                Using _F As New Form
+                    Dim _TB As TextBox = FocusedBox(_F)
                     For Each _Snd As Boolean In {True, False}
                         _RqSndK = _Snd
                         _TB.Text = "old"

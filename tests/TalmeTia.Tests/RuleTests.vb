@@ -104,16 +104,8 @@ Partial Public Class TalmeTiaTests
                 _MakeCheck()
                 Clipboard.SetText("pasted")
                 _Read_CopyText(_MI_CopyText)
-                Using _F As New Form, _TB As New TextBox With {.Multiline = True, .AcceptsTab = True, .Dock = DockStyle.Fill}
-                    _F.Controls.Add(_TB)
-                    _F.Show()
-                    _F.Activate()
-                    For _I As Integer = 1 To 100
-                        If Form.ActiveForm Is _F Then Exit For
-                        Application.DoEvents()
-                        Threading.Thread.Sleep(20)
-                    Next
-                    _TB.Focus()
+                Using _F As New Form
+                    Dim _TB As TextBox = FocusedBox(_F)
                     _TB.Text = "old text"
                     _MI_Click_SendKeyCode(_MI_CopyText.DropDownItems(4), Mouse(MouseButtons.Left))
                     _MI_Click_PasteClipTxt(_MI_CopyText.DropDownItems(0), Mouse(MouseButtons.Left))

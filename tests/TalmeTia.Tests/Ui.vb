@@ -119,6 +119,22 @@ Public Module Ui
         Return _MI.DropDownItems.Cast(Of ToolStripItem).Select(Function(x) x.Text).ToArray
     End Function
 
+    ''' <summary>A shown, active form of this program with a focused multi-line box to type into.</summary>
+    Public Function FocusedBox(ByVal _F As Form) As TextBox
+        Dim _TB As New TextBox With {.Multiline = True, .AcceptsTab = True, .Dock = DockStyle.Fill}
+        _F.Controls.Add(_TB)
+        _F.Show()
+        _F.Activate()
+        ' The window manager activates the form in its own time.
+        For _I As Integer = 1 To 100
+            If Form.ActiveForm Is _F Then Exit For
+            Application.DoEvents()
+            Thread.Sleep(20)
+        Next
+        _TB.Focus()
+        Return _TB
+    End Function
+
     Public Function Mouse(ByVal _Btn As MouseButtons) As MouseEventArgs
         Return New MouseEventArgs(_Btn, 1, 0, 0, 0)
     End Function
