@@ -690,7 +690,7 @@ Partial Module Module1
                     Case "%tab%"
                         SendKeys.SendWait("{TAB}")
                     Case "%new%"
-                        SendKeys.SendWait("^{HOME}^+{END}{DEL}")
+                        SendKeys.SendWait("^{HOME}^+{END}{BS}")
                     Case ""
                     Case Else
                         If _Part.ToLower.StartsWith("%pass:") Then
