@@ -740,6 +740,8 @@ ByVal uFlag As Integer) As Boolean
                 _Chk = True
             End Try
             If Not _Chk Then
+                ' The designer already shows the tray icon; hide it, or Mono removes it after exit.
+                _FormMain._NI.Visible = False
                 Exit Sub
             End If
 

@@ -36,8 +36,11 @@ Partial Public Class TalmeTiaTests
                 Next
                 Thread.Sleep(1000)
                 Assert.True(File.Exists(Path.Combine(_App, "TalmeTia_Menu.sqlite")))
+                _Psi.RedirectStandardError = True
                 Using _Second As Process = Process.Start(_Psi)
                     Assert.True(_Second.WaitForExit(10000))
+                    Assert.Equal(0, _Second.ExitCode)
+                    Assert.Equal("", _Second.StandardError.ReadToEnd)
                 End Using
                 Assert.False(_First.HasExited)
                 Assert.False(File.Exists(Path.Combine(_App, "Err.log")))
