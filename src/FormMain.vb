@@ -128,6 +128,7 @@ Public Partial Class FormMain
 
   Private Sub _CMS2_Closing(ByVal sender As Object, ByVal e As ToolStripDropDownClosingEventArgs) Handles _CMS2.Closing
     Try
+      _MnuAct = False
       _CMS2.Visible = False
     Catch ex As Exception
       _LogOut(ex)
@@ -334,9 +335,9 @@ Public Partial Class FormMain
       _PrvClick = "R"
       _RClickPoint = e.Point
       _RCPBackPoint = e.Point
-      ' A press on a desktop icon is held back, and so is its release, which opens the icon menu;
-      ' any other press and its release pass.
-      _RBtnDn = Not (e.ProcessPath.ToLower = "*desktop*" AndAlso e.IconPath <> "") OrElse _ThroughRB OrElse _ToDesktop OrElse _LDn OrElse _InShow
+      ' A press on a desktop icon that gets the icon menu is held back, and so is its release, which
+      ' opens the menu; any other press and its release pass.
+      _RBtnDn = Not (e.ProcessPath.ToLower = "*desktop*" AndAlso e.IconPath <> "" AndAlso _IsIconMenu(e.IconPath)) OrElse _ThroughRB OrElse _ToDesktop OrElse _LDn OrElse _InShow
       e.Handled = Not _RBtnDn
     Catch ex As Exception
       _LogOut(ex)
@@ -355,6 +356,38 @@ Public Partial Class FormMain
       _LogOut(ex)
     End Try
   End Sub
+
+  ' The icon menu opens only for a folder, a previewable file or an .exe. Other icons keep their
+  ' normal right-click behaviour. _TempObj is left as the icon's target.
+  Private Function _IsIconMenu(ByVal _Icon As String) As Boolean
+    _TempObj = _Icon
+    _IsDir = False
+    _IsPV = False
+    If File.Exists(_TempObj) Then
+      _IsPV = True
+      If Path.GetExtension(_TempObj).ToLower = ".lnk" Then
+        _TempObj = CType(CType(_Shell, IWshRuntimeLibrary.IWshShell3).CreateShortcut(_TempObj), IWshRuntimeLibrary.IWshShortcut).TargetPath
+        If File.Exists(_TempObj) Then
+        ElseIf Directory.Exists(_TempObj) Then
+          _IsPV = False
+          _IsDir = True
+        End If
+      End If
+    ElseIf Directory.Exists(_TempObj) Then
+      _IsDir = True
+    End If
+    _WkExt = Path.GetExtension(_TempObj).ToLower
+    ' Only an existing file can be .exe, since _IsExe copies _IsPV before _IsPV is
+    ' narrowed to preview extensions.
+    _IsExe = _IsPV
+    If _IsPV AndAlso Array.IndexOf(_ExtList, _WkExt) = -1 AndAlso Array.IndexOf(_SPIExtList, _WkExt) = -1 AndAlso Array.IndexOf(_TxtList, _WkExt) = -1 Then
+      _IsPV = False
+    End If
+    If _WkExt <> ".exe" Then
+      _IsExe = False
+    End If
+    Return _IsDir OrElse _IsPV OrElse _IsExe
+  End Function
 
   Public Sub _MH_RButtonUp(ByVal sender As Object, ByVal e As MyHookEventArgs) Handles _MH.RButtonUp
     Try
@@ -381,35 +414,7 @@ Public Partial Class FormMain
             ' The hook reports "*desktop*" as the process path for the desktop. A right release on
             ' an icon there is classified below.
             If e.ProcessPath.ToLower = "*desktop*" AndAlso e.IconPath <> "" Then
-              _TempObj = e.IconPath
-              _IsDir = False
-              _IsPV = False
-              If File.Exists(_TempObj) Then
-                _IsPV = True
-                If Path.GetExtension(_TempObj).ToLower = ".lnk" Then
-                  _TempObj = CType(CType(_Shell, IWshRuntimeLibrary.IWshShell3).CreateShortcut(_TempObj), IWshRuntimeLibrary.IWshShortcut).TargetPath
-                  If File.Exists(_TempObj) Then
-                  ElseIf Directory.Exists(_TempObj) Then
-                    _IsPV = False
-                    _IsDir = True
-                  End If
-                End If
-              ElseIf Directory.Exists(_TempObj) Then
-                _IsDir = True
-              End If
-              _WkExt = Path.GetExtension(_TempObj).ToLower
-              ' Only an existing file can be .exe, since _IsExe copies _IsPV before _IsPV is
-              ' narrowed to preview extensions.
-              _IsExe = _IsPV
-              If _IsPV AndAlso Array.IndexOf(_ExtList, _WkExt) = -1 AndAlso Array.IndexOf(_SPIExtList, _WkExt) = -1 AndAlso Array.IndexOf(_TxtList, _WkExt) = -1 Then
-                _IsPV = False
-              End If
-              If _WkExt <> ".exe" Then
-                _IsExe = False
-              End If
-              ' The icon menu opens only for a folder, a previewable file or an .exe. Other icons
-              ' keep their normal right-click behaviour.
-              If _IsDir OrElse _IsPV OrElse _IsExe Then
+              If _IsIconMenu(e.IconPath) Then
                 _CMS2.Show(_RClickPoint.X, _RClickPoint.Y)
                 _MnuAct = True
                 _DTIconSubMenu(_TempObj)

@@ -189,6 +189,11 @@ Partial Public Class TalmeTiaTests
                 _Click(_Fold)
                 Assert.True(_FormMain._CMS2.Visible)
                 Assert.Equal({"Sub", "f"}, Texts(CType(_FormMain._CMS2.Items(0), ToolStripMenuItem)))
+                ' Once the icon menu has closed, a tray click opens the launcher menu again.
+                _FormMain._CMS2.Close()
+                GetType(FormMain).GetMethod("_NI_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(_FormMain, {Nothing, EventArgs.Empty})
+                Assert.True(_FormMain._CMS1.Visible)
+                _FormMain._CMS1.Close()
                 _Click(_Png)
                 Assert.Equal(New Size(120, 120), _CurPVPic.PicSize)
                 Assert.Equal(120, _CurPVPic.Width)

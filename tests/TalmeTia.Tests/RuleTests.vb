@@ -80,8 +80,8 @@ Partial Public Class TalmeTiaTests
                 _FormMain._CMS2ClrDlg()
                 Assert.False(Hook.Send(WM_RBUTTONDOWN, HookArgs(70, 70, "/usr/bin/editor", "")))
                 Assert.False(Hook.Send(WM_RBUTTONUP, HookArgs(70, 70, "/usr/bin/editor", "")))
-                Assert.True(Hook.Send(WM_RBUTTONDOWN, HookArgs(70, 70, "*desktop*", _Doc)))
-                Hook.Send(WM_RBUTTONUP, HookArgs(70, 70, "*desktop*", _Doc))
+                Assert.False(Hook.Send(WM_RBUTTONDOWN, HookArgs(70, 70, "*desktop*", _Doc)))
+                Assert.False(Hook.Send(WM_RBUTTONUP, HookArgs(70, 70, "*desktop*", _Doc)))
                 Assert.False(_FormMain._CMS2.Visible)
 
                 _NoRingList.Add("hidden.exe")
