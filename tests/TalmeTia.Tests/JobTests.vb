@@ -40,7 +40,8 @@ Partial Public Class TalmeTiaTests
                 Using _Second As Process = Process.Start(_Psi)
                     Assert.True(_Second.WaitForExit(10000))
                     Assert.Equal(0, _Second.ExitCode)
-                    Assert.Equal("", _Second.StandardError.ReadToEnd)
+                    ' Mono's X11 driver itself may print this one line when it opens the display.
+                    Assert.Equal("", _Second.StandardError.ReadToEnd.Replace("Could not set X locale modifiers" & Environment.NewLine, ""))
                 End Using
                 Assert.False(_First.HasExited)
                 Assert.False(File.Exists(Path.Combine(_App, "Err.log")))
