@@ -540,6 +540,7 @@ Public Partial Class FormMain
           _InShow = False
           _pFile.StartInfo.FileName = _PVFile
           _pFile.Start()
+          _pFile.Dispose()
         End If
       Catch ex As Exception
         _LogOut(ex)
@@ -647,12 +648,14 @@ Public Partial Class FormMain
       ' If icon extraction fails, the item is added with no image. The first icon seen for each
       ' extension is cached in _DctExtImg.
       Try
-        Dim _Icon As New Icon(Icon.ExtractAssociatedIcon(_Path), 16, 16)
+        Dim _SrcIcon As Icon = Icon.ExtractAssociatedIcon(_Path)
+        Dim _Icon As New Icon(_SrcIcon, 16, 16)
         _VMI._Image = _Icon.ToBitmap
         If Not _DctExtImg.ContainsKey(Path.GetExtension(_Path).ToLower) Then
           _DctExtImg.Add(Path.GetExtension(_Path).ToLower, _VMI._Image)
         End If
         _Icon.Dispose()
+        _SrcIcon.Dispose()
       Catch exIcon As Exception
       End Try
       _AddVMI(_VMI, 1)

@@ -84,8 +84,11 @@ Public Class FormMenuEdit
                     _CPLPath = "_MI_Other\_MI_CtrlPanel\" & _CPLList(_CIdx).Name
                     _CPLList(_CIdx).Tag = _CPLPath
                     ' Shrink the associated icon to 16x16 to fit a menu row.
-                    Dim _Icn As Icon = New Icon(Icon.ExtractAssociatedIcon(_KeyVal.Key), 16, 16)
+                    Dim _SrcIcn As Icon = Icon.ExtractAssociatedIcon(_KeyVal.Key)
+                    Dim _Icn As Icon = New Icon(_SrcIcn, 16, 16)
                     _CPLList(_CIdx).Image = _Icn.ToBitmap
+                    _Icn.Dispose()
+                    _SrcIcn.Dispose()
                     AddHandler _CPLList(_CIdx).MouseDown, AddressOf _MI_Click    'イベント追加
                     _CurMI.DropDownItems.Add(_CPLList(_CIdx))
                     _VMI = Nothing

@@ -102,6 +102,7 @@ Partial Public Class FormRing
             _InPaint = False
 
         Catch ex As Exception
+            _InPaint = False
             _LogOut(ex)
         End Try
 
@@ -185,6 +186,7 @@ Partial Public Class FormRing
             _InRing = False
 
         Catch ex As Exception
+            _InRing = False
             _LogOut(ex)
         End Try
     End Sub

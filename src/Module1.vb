@@ -433,8 +433,8 @@ Partial Module Module1
     End Structure
 
     Public Structure KEYBDINPUT
-        Dim wVk As Integer
-        Dim wScan As Integer
+        Dim wVk As Short
+        Dim wScan As Short
         Dim dwFlags As Integer
         Dim time As Integer
         Dim dwExtraInfo As IntPtr
@@ -831,6 +831,8 @@ ByVal uFlag As Integer) As Boolean
             _ReadIni()
 
             Application.Run(_FormMain)
+            ' Holds the mutex until the program ends; unreferenced, it could be finalized and freed.
+            GC.KeepAlive(_Ms)
 
             _BGW_MenuItem.CancelAsync()
 
@@ -1098,7 +1100,7 @@ ByVal uFlag As Integer) As Boolean
         Dim _Tags() As String
         Dim _IndIdx As Integer
         Dim _MIS As ToolStripMenuItem
-        Dim _BMis As ToolStripMenuItem
+        Dim _BMis As ToolStripItem
         Dim _I As Integer
         Dim _J As Integer
 
@@ -1138,7 +1140,7 @@ ByVal uFlag As Integer) As Boolean
                     For _J = 1 To _Tags.Length - 2
                         For Each _BMis In _MIS.DropDownItems
                             If _BMis.Name = _Tags(_J) Then
-                                _MIS = _BMis
+                                _MIS = CType(_BMis, ToolStripMenuItem)
                                 Exit For
                             End If
                         Next
@@ -1744,9 +1746,9 @@ ByVal uFlag As Integer) As Boolean
                 If _S2 > -1 Then
                     _S3 = _Src.ToLower.IndexOf("%", _S2 + 1)
                     If _S3 > -1 Then
-                        ' The length decides how much text is taken, not the closing "%". Example:
-                        ' "id %pass:4:abcd% x" gives _Len 4 and _Pas "abcd", and the tail " x"
-                        ' after the "%" is kept.
+                        ' The length decides how much text is taken, not the first "%" (the text
+                        ' may hold one). Example: "id %pass:4:abcd% x" gives _Len 4 and _Pas
+                        ' "abcd", and the tail " x" after the "%" that closes the text is kept.
                         _Len = CInt(_Src.Substring(_S1 + 6, _S2 - _S1 - 6))
                         _Pas = _Src.Substring(_S2 + 1, _Len)
                         _Encs = Encoding.UTF8.GetBytes(_Pas)
@@ -1756,7 +1758,7 @@ ByVal uFlag As Integer) As Boolean
                         _Strs = Convert.ToBase64String(_Enc)
                         ' The new length is that of the Base64 text, so _DecPas can cut it out the
                         ' same way, e.g. "%pass:24:<24 Base64 chars>%".
-                        Return _Src.Substring(0, _S1 + 6) & _Strs.Length.ToString & ":" & _Strs & "%" & _Src.Substring(_S3 + 1)
+                        Return _Src.Substring(0, _S1 + 6) & _Strs.Length.ToString & ":" & _Strs & "%" & _Src.Substring(_S2 + _Len + 2)
                     End If
                 End If
             End If
@@ -1952,6 +1954,8 @@ ByVal uFlag As Integer) As Boolean
                 _Sx = CStr(_So("ExecutablePath"))
                 _So.Dispose()
             Next
+            _SOC.Dispose()
+            _Caps.Dispose()
             Return _Sx
         Catch ex As Exception
             _LogOut(ex)
@@ -1986,10 +1990,10 @@ ByVal uFlag As Integer) As Boolean
             End If
 
             ' Monitor.Wait gives up _LockSleep1 while blocked, so the worker can enter it and
-            ' pulse back. The worker's Finally also pulses this lock, so this wait ends even when
-            ' arming fails.
-            If Monitor.TryEnter(_LockSleep1) Then
-                If Monitor.Wait(_LockSleep1) AndAlso _SleepRdy Then
+            ' pulse back. An answer given before this wait is seen in _SleepRdy, and a lost one
+            ' (arming failed before the wait) ends the wait after 10 s, as the worker's own does.
+            If Monitor.TryEnter(_LockSleep1, 10000) Then
+                If (_SleepRdy OrElse Monitor.Wait(_LockSleep1, 10000)) AndAlso _SleepRdy Then
                     Monitor.Pulse(_LockSleep1)
                     Monitor.Exit(_LockSleep1)
                     _SleepFail = False
@@ -2059,8 +2063,9 @@ ByVal uFlag As Integer) As Boolean
             End If
 
             ' Only here does _SleepRdy become True, and it is set before the pulse so the waiting
-            ' thread sees it when it wakes.
-            If Monitor.TryEnter(_LockSleep1) Then
+            ' thread sees it when it wakes. The lock is waited for while that thread holds it
+            ' on its way into Monitor.Wait.
+            If Monitor.TryEnter(_LockSleep1, 10000) Then
                 _SleepRdy = True
                 _SleepFail = False
                 Dim _flag As Boolean = True
@@ -2178,6 +2183,9 @@ ByVal uFlag As Integer) As Boolean
             _Input.ki.dwFlags = KEYEVENTF_KEYDOWN
             _Input.ki.time = 0
             _Input.ki.dwExtraInfo = IntPtr.Zero
+            _RV = SendInput(1, _Input, Marshal.SizeOf(_Input))
+            ' The key is released again, or it stays pressed.
+            _Input.ki.dwFlags = KEYEVENTF_KEYUP
             _RV = SendInput(1, _Input, Marshal.SizeOf(_Input))
 
             Application.DoEvents()

@@ -90,11 +90,13 @@ Public Class _ToolStripPicture : Inherits ToolStripControlHost
                 End If
 
                 ' The clone becomes the item image, so disposing bmp afterwards leaves Image
-                ' intact.
+                ' intact; the image it replaces is disposed.
                 Dim bmp As New Bitmap(_Width, _Height)
+                Dim _OldImage As Image = Me.Image
                 Try
                     Me.OzPB.DrawToBitmap(bmp, New Rectangle(0, 0, bmp.Width, bmp.Height))
                     Me.Image = CType(bmp.Clone(), Bitmap)
+                    If _OldImage IsNot Nothing Then _OldImage.Dispose()
                 Finally
                     If bmp Is Nothing = False Then bmp.Dispose()
                 End Try

@@ -75,12 +75,19 @@ Partial Public Class TalmeTiaTests
     Public Sub J03_LaterRunReadsTheSameMenuFromTheDB()
         NewDesktop()
         Directory.CreateDirectory(Path.Combine(Desk, "Gone"))
+        File.WriteAllText(Path.Combine(Desk, "Gone", "in.txt"), "i")
         File.WriteAllText(Path.Combine(Desk, "a.txt"), "a")
         Run(Sub()
                 _MakeCheck()
-                Directory.Delete(Path.Combine(Desk, "Gone"))
+                ' A separator saved in a submenu before a folder that has entries of its own.
+                Using _C As New SQLiteConnection("Data Source=" & Path.Combine(Dir, "TalmeTia_Menu.sqlite")), _Cmd As New SQLiteCommand("Insert Into Menu Select Idx + 0.5, '_Sep_D', '-', '_MI_DT\_Sep_D', Null, 1, 0, 0, 0, 0 From Menu Where Tag = '_MI_DT'", _C)
+                    _C.Open()
+                    _Cmd.ExecuteNonQuery()
+                End Using
+                Directory.Delete(Path.Combine(Desk, "Gone"), True)
                 _MakeCheck()
-                Assert.Equal({"Gone", "a"}, Texts(Item("_MI_DT")))
+                Assert.Equal({"", "Gone", "a"}, Texts(Item("_MI_DT")))
+                Assert.Equal({"in"}, Texts(Item("_MI_DT\_MI_Gone")))
                 Assert.Equal(1, _FormMain._CMS1.Items.Cast(Of ToolStripItem).Count(Function(x) x.Name = "_MI_DT"))
                 Assert.Equal(Path.Combine(Desk, "a.txt"), _DctMenuFile1("_MI_DT\_MI_a.txt"))
             End Sub)
@@ -233,6 +240,8 @@ Partial Public Class TalmeTiaTests
                 Dim _Lines As String() = File.ReadAllLines(_File, Text.Encoding.GetEncoding(932))
                 Assert.Equal(4, _Lines.Length)
                 Assert.DoesNotContain("abcd", _Lines(1))
+                ' A password may hold "%": its length, not the first "%", ends it.
+                Assert.Equal("x %pass:5:a%b%c% y", _DecPas(_EncPas("x %pass:5:a%b%c% y")))
                 Assert.Equal("clip", _Lines(3))
                 Clipboard.SetText("more")
                 _AdTask()
@@ -296,18 +305,32 @@ Partial Public Class TalmeTiaTests
     <Fact>
     Public Sub J13_SleepArmsTheWakeTimerAndReleasesIt()
         NewDesktop()
-        _ResumeTime = Now.AddSeconds(3)
-        Dim _Sw As Stopwatch = Stopwatch.StartNew
-        _Sleep_Resume()
-        Assert.True(_Sw.ElapsedMilliseconds < 9000)
-        Assert.True(WaitFor(Function() _HTimer = IntPtr.Zero))
-        Assert.True(_Sw.ElapsedMilliseconds >= 3000)
+        For Each _Held As Boolean In {False, True}
+            _ResumeTime = Now.AddSeconds(4)
+            If _Held Then
+                ' The answer lock is busy when the worker answers, as while a thread is on its way
+                ' into Monitor.Wait: the answer must still arrive.
+                Call New Thread(Sub()
+                                    Thread.Sleep(1500)
+                                    SyncLock _LockSleep1
+                                        Thread.Sleep(1000)
+                                    End SyncLock
+                                End Sub).Start()
+            End If
+            Dim _Sw As Stopwatch = Stopwatch.StartNew
+            _Sleep_Resume()
+            Assert.True(_Sw.ElapsedMilliseconds < 9000)
+            Assert.True(WaitFor(Function() _HTimer = IntPtr.Zero))
+            Assert.True(_Sw.ElapsedMilliseconds >= 4000)
+        Next
     End Sub
 
     <Fact>
     Public Sub J14_WheelOverTheMenuIsTakenAsKeys()
         Run(Sub()
                 _MakeCheck()
+                ' SendInput reads 16-bit key codes, then the flags.
+                Assert.Equal(4, Runtime.InteropServices.Marshal.OffsetOf(GetType(KEYBDINPUT), "dwFlags").ToInt32)
                 _SelMI = Item("_MI_DT")
                 Assert.True(Hook.Send(&H20A, New OzKMHook.MyHookEventArgs With {.Delta = -120, .ProcessPath = "\bin\TalmeTia.exe"}))
                 Assert.False(Hook.Send(&H20A, New OzKMHook.MyHookEventArgs With {.Delta = -120, .ProcessPath = "\bin\other.exe"}))
