@@ -306,6 +306,7 @@ Partial Public Class TalmeTiaTests
     Public Sub J13_SleepArmsTheWakeTimerAndReleasesIt()
         NewDesktop()
         For Each _Held As Boolean In {False, True}
+            Dim _Sw As Stopwatch = Stopwatch.StartNew
             _ResumeTime = Now.AddSeconds(4)
             If _Held Then
                 ' The answer lock is busy when the worker answers, as while a thread is on its way
@@ -317,7 +318,6 @@ Partial Public Class TalmeTiaTests
                                     End SyncLock
                                 End Sub).Start()
             End If
-            Dim _Sw As Stopwatch = Stopwatch.StartNew
             _Sleep_Resume()
             Assert.True(_Sw.ElapsedMilliseconds < 9000)
             Assert.True(WaitFor(Function() _HTimer = IntPtr.Zero))
