@@ -47,16 +47,15 @@ Public Partial Class FormMain
       If _MI.DropDownItems.Count > 0 Then
         Dim pHwnd As IntPtr = _MI.DropDown.Handle
         If _SelMI.DropDownItems.Count > 0 AndAlso _SelMI.DropDown.Visible Then
-          ' &H100 is WM_KEYDOWN. Key 37 (Left) first closes the submenu that is open under the
-          ' selected item, so the next key moves within the parent list.
-          PostMessage(pHwnd, &H100, 37, IntPtr.Zero)
+          ' Left first closes the submenu that is open under the selected item, so the next key
+          ' moves within the parent list.
+          PostMessage(pHwnd, WM_KEYDOWN, VK_LEFT, IntPtr.Zero)
         End If
-        ' Wheel down posts Down (40) and wheel up posts Up (38), so one notch moves the selection
-        ' by one item.
+        ' Wheel down posts Down and wheel up posts Up, so one notch moves the selection by one item.
         If e.Delta < 0 Then
-          PostMessage(pHwnd, &H100, 40, IntPtr.Zero)
+          PostMessage(pHwnd, WM_KEYDOWN, VK_DOWN, IntPtr.Zero)
         Else
-          PostMessage(pHwnd, &H100, 38, IntPtr.Zero)
+          PostMessage(pHwnd, WM_KEYDOWN, VK_UP, IntPtr.Zero)
         End If
       End If
     Catch ex As Exception
@@ -66,9 +65,8 @@ Public Partial Class FormMain
 
   Private Sub _SetTopMost()
     Try
-      ' -1 is HWND_TOPMOST. 1107 is SWP_NOSIZE, SWP_NOMOVE, SWP_NOACTIVATE, SWP_SHOWWINDOW and
-      ' SWP_NOSENDCHANGING, so only the z-order changes and the form does not take focus.
-      SetWindowPos(CInt(Me.Handle), -1, 0, 0, 0, 0, 1107)
+      ' Only the z-order changes, and the form does not take focus.
+      SetWindowPos(CInt(Me.Handle), HWND_TOPMOST, 0, 0, 0, 0, SWP_NOSIZE Or SWP_NOMOVE Or SWP_NOACTIVATE Or SWP_SHOWWINDOW Or SWP_NOSENDCHANGING)
     Catch ex As Exception
       _LogOut(ex)
     End Try
@@ -285,9 +283,8 @@ Public Partial Class FormMain
 #Region "_MH"
   Private Sub _MH_KeyDown(sender As Object, e As MyHookEventArgs) Handles _MH.KeyDown
     Try
-      ' vkCode 145 is Scroll Lock. Both down and up are swallowed so its toggle state never
-      ' changes.
-      If e.vkCode = 145 Then
+      ' Scroll Lock: both down and up are swallowed so its toggle state never changes.
+      If e.vkCode = Keys.Scroll Then
         e.Handled = True
       End If
     Catch ex As Exception
@@ -297,7 +294,7 @@ Public Partial Class FormMain
 
   Private Sub _MH_KeyUp(sender As Object, e As MyHookEventArgs) Handles _MH.KeyUp
     Try
-      If e.vkCode = 145 Then
+      If e.vkCode = Keys.Scroll Then
         e.Handled = True
         ' A press while the ring is already requested does nothing, so the ring's timer is not
         ' restarted.

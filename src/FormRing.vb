@@ -89,7 +89,7 @@ Partial Public Class FormRing
                 Dim HdcF As IntPtr = e.Graphics.GetHdc
                 Dim HBmp As IntPtr = _RingBMP.GetHbitmap
                 Dim HBitOld As IntPtr = SelectObject(HdcM, HBmp)
-                BitBlt(HdcF, 0, 0, w, h, HdcM, 0, 0, 13369376)
+                BitBlt(HdcF, 0, 0, w, h, HdcM, 0, 0, SRCCOPY)
                 ' The old bitmap must be selected back before HBmp is deleted; GetHbitmap makes a
                 ' new handle every paint, so each must be freed.
                 SelectObject(HdcM, HBitOld)
@@ -112,8 +112,7 @@ Partial Public Class FormRing
         Get
             Dim c As CreateParams = MyBase.CreateParams
             If Not Me.DesignMode Then
-                '0x8000000 WS_EX_NOACTIVATE
-                c.ExStyle = c.ExStyle Or &H8000000
+                c.ExStyle = c.ExStyle Or WS_EX_NOACTIVATE
             End If
             Return c
         End Get

@@ -1031,7 +1031,7 @@ ByVal uFlag As Integer) As Boolean
         Try
             _StrDB = "Version=3;Data Source=" & _MyPath & "\TalmeTia_Menu.sqlite;New=False;Compress=True;"
             ' SHGetFolderPath writes into a fixed 260-character buffer; the trailing nulls are
-            ' trimmed below. A result of 0 is S_OK; on failure the path stays "".
+            ' trimmed below. On failure the path stays "".
             _Str = New FixedLengthString(260)
 
             _CntM = 0
@@ -1039,12 +1039,12 @@ ByVal uFlag As Integer) As Boolean
 
             _AllDskTop = ""
             _Res = SHGetFolderPath(0, CSIDL_COMMON_DESKTOPDIRECTORY, 0, 0, _Str.Value)
-            If _Res = 0 Then
+            If _Res = S_OK Then
                 _AllDskTop = _Str.Value.TrimEnd(vbNullChar)
             End If
             _AllPgm = ""
             _Res = SHGetFolderPath(0, CSIDL_COMMON_PROGRAMS, 0, 0, _Str.Value)
-            If _Res = 0 Then
+            If _Res = S_OK Then
                 _AllPgm = _Str.Value.TrimEnd(vbNullChar)
             End If
             _StrUp(0) = _AllPgm & "\Startup"
@@ -1865,7 +1865,7 @@ ByVal uFlag As Integer) As Boolean
             ' Throws when the process has ended, which skips activation.
             _Proc = System.Diagnostics.Process.GetProcessById(_Pid)
             If IsIconic(_hWnd_Tgt) Then
-                ShowWindowAsync(_hWnd_Tgt, 9)
+                ShowWindowAsync(_hWnd_Tgt, SW_RESTORE)
             End If
             AppActivate(_StrPar(2))
 
