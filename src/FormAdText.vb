@@ -48,8 +48,7 @@ Public Class FormAdText
 
     Private Sub _B_New_Click(sender As Object, e As EventArgs) Handles _B_New.Click
         Try
-            Dim s = _TB_AddText.Text
-            _TB_AddText.Text = "%New%" & s
+            _TB_AddText.Text = "%New%" & _TB_AddText.Text
         Catch ex As Exception
             _LogOut(ex)
         End Try

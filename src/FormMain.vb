@@ -37,9 +37,8 @@ Public Partial Class FormMain
 
   Private Sub Me_MouseWheel(sender As Object, e As MouseEventArgs)
     Try
-      Dim _He As HandledMouseEventArgs = CType(e, HandledMouseEventArgs)
       ' Marking the wheel event handled stops the default scroll while the menu is driven by keys.
-      _He.Handled = True
+      CType(e, HandledMouseEventArgs).Handled = True
       If _SelMI Is Nothing Then
         Exit Sub
       End If
@@ -188,7 +187,7 @@ Public Partial Class FormMain
       ' preview uses the target's extension.
       Dim _Ext As String = Path.GetExtension(_ClassName).ToLower
       If _Ext = ".lnk" Then
-        Dim _Shortcut As IWshRuntimeLibrary.IWshShortcut = CType(CType(_Shell, IWshRuntimeLibrary.IWshShell3).CreateShortcut(_ClassName), IWshRuntimeLibrary.IWshShortcut)
+        Dim _Shortcut As IWshRuntimeLibrary.IWshShortcut = CType(_Shell.CreateShortcut(_ClassName), IWshRuntimeLibrary.IWshShortcut)
         _ClassName = _Shortcut.TargetPath
         _Ext = Path.GetExtension(_ClassName).ToLower
       End If
@@ -263,15 +262,15 @@ Public Partial Class FormMain
       _RqRing = False
       _RingBak = False
       _FormRing.Visible = False
-      Dim _FO As FormOpt = _FormOpt
-      _FO._ChkB_Ring.Checked = False
-      _FO._B_RingCol1.Enabled = False
-      _FO._B_RingCol2.Enabled = False
-      _FO._TB_RingSize.Enabled = False
-      _FO._TB_RingWidth.Enabled = False
-      _FO._TB_RotSpeed.Enabled = False
-      _FO._ChkB_Rot.Enabled = False
-      _FO = Nothing
+      With _FormOpt
+        ._ChkB_Ring.Checked = False
+        ._B_RingCol1.Enabled = False
+        ._B_RingCol2.Enabled = False
+        ._TB_RingSize.Enabled = False
+        ._TB_RingWidth.Enabled = False
+        ._TB_RotSpeed.Enabled = False
+        ._ChkB_Rot.Enabled = False
+      End With
       ' Cursor checks paused while the ring was shown resume here.
       _FormMain._TimChk.Start()
       _FormRing._Tim_Rev.Stop()
@@ -305,15 +304,15 @@ Public Partial Class FormMain
           ' Centres the ring on the cursor. A 100 x 100 ring at (500,300) is placed at (450,250).
           _FormRing.Location = New Point(_HovPoint.X - CInt(_FormRing.Width / 2), _HovPoint.Y - CInt(_FormRing.Height / 2))
           _FormRing.Visible = _RqRing
-          Dim _FO As FormOpt = _FormOpt
-          _FO._ChkB_Ring.Checked = _RqRing
-          _FO._B_RingCol1.Enabled = _RqRing
-          _FO._B_RingCol2.Enabled = _RqRing
-          _FO._TB_RingSize.Enabled = _RqRing
-          _FO._TB_RingWidth.Enabled = _RqRing
-          _FO._TB_RotSpeed.Enabled = _RqRing
-          _FO._ChkB_Rot.Enabled = _RqRing
-          _FO = Nothing
+          With _FormOpt
+            ._ChkB_Ring.Checked = _RqRing
+            ._B_RingCol1.Enabled = _RqRing
+            ._B_RingCol2.Enabled = _RqRing
+            ._TB_RingSize.Enabled = _RqRing
+            ._TB_RingWidth.Enabled = _RqRing
+            ._TB_RotSpeed.Enabled = _RqRing
+            ._ChkB_Rot.Enabled = _RqRing
+          End With
           _FormMain._TimChk.Stop()
           _FormRing._Tim_Rev.Start()
           _TimRingCall.Start()
@@ -363,7 +362,7 @@ Public Partial Class FormMain
     If File.Exists(_TempObj) Then
       _IsPV = True
       If Path.GetExtension(_TempObj).ToLower = ".lnk" Then
-        _TempObj = CType(CType(_Shell, IWshRuntimeLibrary.IWshShell3).CreateShortcut(_TempObj), IWshRuntimeLibrary.IWshShortcut).TargetPath
+        _TempObj = CType(_Shell.CreateShortcut(_TempObj), IWshRuntimeLibrary.IWshShortcut).TargetPath
         If File.Exists(_TempObj) Then
         ElseIf Directory.Exists(_TempObj) Then
           _IsPV = False
@@ -511,7 +510,6 @@ Public Partial Class FormMain
     Try
       Try
         Dim _pFile As New Process
-        Dim _cmdline As String = ""
         If Me._NI IsNot Nothing Then
           If _InWork Then
             Me._NI.Icon = _NI_IconD
@@ -671,9 +669,8 @@ Public Partial Class FormMain
   Public Sub _DDShowDlg(ByVal _MI As Object)
     Try
       If _MI IsNot Nothing AndAlso TypeOf _MI Is ToolStripMenuItem Then
-        Dim _TSMI As ToolStripMenuItem = CType(_MI, ToolStripMenuItem)
         _IsPreview = False
-        _TSMI.DropDown.Show()
+        CType(_MI, ToolStripMenuItem).DropDown.Show()
       End If
     Catch ex As Exception
       _LogOut(ex)
@@ -683,8 +680,7 @@ Public Partial Class FormMain
   Public Sub _MIDDClrDlg(ByVal _MI As Object)
     Try
       If _MI IsNot Nothing AndAlso TypeOf _MI Is ToolStripMenuItem Then
-        Dim _TSMI As ToolStripMenuItem = CType(_MI, ToolStripMenuItem)
-        _TSMI.DropDownItems.Clear()
+        CType(_MI, ToolStripMenuItem).DropDownItems.Clear()
       End If
     Catch ex As Exception
       _LogOut(ex)
@@ -740,19 +736,15 @@ Public Partial Class FormMain
         End If
         _CMS1.Items.Add(_TSMI)
       ElseIf TypeOf _MI Is ToolStripSeparator Then
-        Dim _TSS As ToolStripSeparator = CType(_MI, ToolStripSeparator)
-        _CMS1.Items.Add(_TSS)
+        _CMS1.Items.Add(CType(_MI, ToolStripSeparator))
       ElseIf TypeOf _MI Is _ToolStripText Then
-        Dim _TST As _ToolStripText = CType(_MI, _ToolStripText)
-        _CMS1.Items.Add(_TST)
+        _CMS1.Items.Add(CType(_MI, _ToolStripText))
       ElseIf TypeOf _MI Is _ToolStripPicture Then
-        Dim _TSP As _ToolStripPicture = CType(_MI, _ToolStripPicture)
-        _CMS1.Items.Add(_TSP)
+        _CMS1.Items.Add(CType(_MI, _ToolStripPicture))
       Else
         ' Any other object must be a ToolStripItem array. Anything else throws and is logged, and
         ' nothing is added.
-        Dim _TSIs() As ToolStripItem = CType(_MI, ToolStripItem())
-        _CMS1.Items.AddRange(_TSIs)
+        _CMS1.Items.AddRange(CType(_MI, ToolStripItem()))
       End If
     Catch ex As Exception
       _LogOut(ex)
@@ -816,20 +808,15 @@ Public Partial Class FormMain
         Exit Sub
       End If
       If TypeOf _MI Is ToolStripMenuItem Then
-        Dim _TSMI As ToolStripMenuItem = CType(_MI, ToolStripMenuItem)
-        _CMS2.Items.Add(_TSMI)
+        _CMS2.Items.Add(CType(_MI, ToolStripMenuItem))
       ElseIf TypeOf _MI Is ToolStripSeparator Then
-        Dim _TSS As ToolStripSeparator = CType(_MI, ToolStripSeparator)
-        _CMS2.Items.Add(_TSS)
+        _CMS2.Items.Add(CType(_MI, ToolStripSeparator))
       ElseIf TypeOf _MI Is _ToolStripText Then
-        Dim _TST As _ToolStripText = CType(_MI, _ToolStripText)
-        _CMS2.Items.Add(_TST)
+        _CMS2.Items.Add(CType(_MI, _ToolStripText))
       ElseIf TypeOf _MI Is _ToolStripPicture Then
-        Dim _TSP As _ToolStripPicture = CType(_MI, _ToolStripPicture)
-        _CMS2.Items.Add(_TSP)
+        _CMS2.Items.Add(CType(_MI, _ToolStripPicture))
       Else
-        Dim _TSIs() As ToolStripItem = CType(_MI, ToolStripItem())
-        _CMS2.Items.AddRange(_TSIs)
+        _CMS2.Items.AddRange(CType(_MI, ToolStripItem()))
       End If
     Catch ex As Exception
       _LogOut(ex)

@@ -76,7 +76,7 @@ Public Class FormMenuEdit
                 For Each _KeyVal As KeyValuePair(Of String, String) In _DctCPL
                     'あらゆるコントロールパネル項目を総当りで作成
                     _CIdx += 1
-                    _CPLList(_CIdx) = New ToolStripMenuItem(_KeyVal.Value.ToString)
+                    _CPLList(_CIdx) = New ToolStripMenuItem(_KeyVal.Value)
                     ' The name comes from the file name without extension, so
                     ' "C:\Windows\System32\desk.cpl" gives "_MI_desk" and the tag
                     ' "_MI_Other\_MI_CtrlPanel\_MI_desk".

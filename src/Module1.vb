@@ -374,12 +374,7 @@ Partial Module Module1
         ''' </summary>
         Function CompareTo(ByVal _obj As Object) As Integer Implements IComparable.CompareTo
             Try
-                Dim _Obj2 As _VMenuItem = CType(_obj, _VMenuItem)
-                Dim Result As Integer
-
-                Result = _Tag.CompareTo(_Obj2._Tag)
-
-                Return Result
+                Return _Tag.CompareTo(CType(_obj, _VMenuItem)._Tag)
             Catch
                 Return 0
             End Try
@@ -1176,7 +1171,6 @@ ByVal uFlag As Integer) As Boolean
     ''' </summary>
     Public Sub _MI2VMI2(ByVal _MI As ToolStripItem, ByVal _Full As String, ByVal _Tgt As Integer)
 
-        Dim _IC As New ImageConverter
         Dim _VMI As _VMenuItem
 
         Dim _TSI As ToolStripItem
@@ -1252,7 +1246,7 @@ ByVal uFlag As Integer) As Boolean
         Try
             _MII = _GetMI(_VMI, 0, _Tgt)
             _MIP = _GetMI(_VMI, 1, _Tgt)
-            _MIP.DropDownItems.Remove(CType(_MII, ToolStripItem))
+            _MIP.DropDownItems.Remove(_MII)
             If _Tgt = 1 Then
                 ' Runs backwards so RemoveAt does not shift entries not yet visited. The trailing
                 ' "\" keeps "A\B" from also matching a sibling "A\BC".
@@ -1569,14 +1563,14 @@ ByVal uFlag As Integer) As Boolean
                 End If
                 _MI_STM.Tag = ""
                 AddHandler _MI_STM.MouseDown, AddressOf _MI_Click_PasteClipTxt
-                _MI_Base.DropDownItems.Add(CType(_MI_STM, ToolStripItem))
+                _MI_Base.DropDownItems.Add(_MI_STM)
 
                 _MI_GT = New ToolStripMenuItem
                 _MI_GT.Name = "_MI_GetCpTxt"
                 _MI_GT.Text = "クリップボード↑を定型文に追加"
                 _MI_GT.Tag = ""
                 AddHandler _MI_GT.MouseDown, AddressOf _MI_Click_AdCopyText
-                _MI_Base.DropDownItems.Add(CType(_MI_GT, ToolStripItem))
+                _MI_Base.DropDownItems.Add(_MI_GT)
             End If
 
             _MI_Res = New ToolStripMenuItem
@@ -1584,11 +1578,11 @@ ByVal uFlag As Integer) As Boolean
             _MI_Res.Text = "定型文.txtを再読み込み"
             _MI_Res.Tag = ""
             AddHandler _MI_Res.MouseDown, AddressOf _MI_Click_ReRead_CopyText
-            _MI_Base.DropDownItems.Add(CType(_MI_Res, ToolStripItem))
+            _MI_Base.DropDownItems.Add(_MI_Res)
 
             _SepTx = New ToolStripSeparator
             _SepTx.Name = "_SepTx"
-            _MI_Base.DropDownItems.Add(CType(_SepTx, ToolStripItem))
+            _MI_Base.DropDownItems.Add(_SepTx)
 
             ' Without the file, _CpyStr keeps its previous contents, since it is cleared only
             ' after this check.
@@ -1623,7 +1617,7 @@ ByVal uFlag As Integer) As Boolean
                 If _CpyStr(_I) = "" Then
                     _SepTx = New ToolStripSeparator
                     _SepTx.Name = "_SepTx" & _I.ToString
-                    _MI_Base.DropDownItems.Add(CType(_SepTx, ToolStripItem))
+                    _MI_Base.DropDownItems.Add(_SepTx)
                 Else
                     _MI_STM = New ToolStripMenuItem
                     _MI_STM.Name = "_MI_CpTxt_" & _I.ToString
@@ -1644,7 +1638,7 @@ ByVal uFlag As Integer) As Boolean
 
                     AddHandler _MI_STM.MouseDown, AddressOf _MI_Click_SendKeyCode
 
-                    _MI_Base.DropDownItems.Add(CType(_MI_STM, ToolStripItem))
+                    _MI_Base.DropDownItems.Add(_MI_STM)
                 End If
             Next
 
@@ -1850,7 +1844,6 @@ ByVal uFlag As Integer) As Boolean
         Dim _Pnt As Point
 
         Try
-            _Proc = New Process
             _MIS = CType(sender, ToolStripMenuItem)
             _StrTsk = _ChgStr(_MIS.Tag)
 
@@ -1917,7 +1910,7 @@ ByVal uFlag As Integer) As Boolean
                             ' VB string "=" treats Nothing like "", so a failed WMI lookup also
                             ' skips the window.
                             If Not _Bf = "" Then
-                                _Txt = _Proc.ProcessName & vbCrLf & _StrWndText.ToString & vbCrLf & _PIDx.ToString & vbCrLf & _hWnd.ToString & vbCrLf & _Bf
+                                _Txt = _Proc.ProcessName & vbCrLf & _StrWndText & vbCrLf & _PIDx.ToString & vbCrLf & _hWnd.ToString & vbCrLf & _Bf
                                 _PrcList.Add(_Txt)
                             End If
 
@@ -2068,7 +2061,6 @@ ByVal uFlag As Integer) As Boolean
             If Monitor.TryEnter(_LockSleep1, 10000) Then
                 _SleepRdy = True
                 _SleepFail = False
-                Dim _flag As Boolean = True
                 Monitor.Pulse(_LockSleep1)
                 Monitor.Exit(_LockSleep1)
             Else
@@ -2354,13 +2346,10 @@ ByVal uFlag As Integer) As Boolean
     End Sub
 
     Public Sub _MakeOpt()
-        Dim _Bf As String
         Dim _Str As String
         Dim _S As String
         Dim _S2 As String
         Try
-            _Bf = ""
-
             With _FormOpt
                 ._ChkB_Save.Checked = _RqSave
                 ._ChkB_AutoSave.Checked = _RqAutoSave
@@ -2370,7 +2359,7 @@ ByVal uFlag As Integer) As Boolean
                 ._ChkB_Ring.Checked = _RqRing
                 ._TB_RingSize.Text = _RingSize.ToString
                 ._TB_RingWidth.Text = _RingWidth.ToString
-                ._ChkB_Rot.Checked = CBool(_RqRot.ToString)
+                ._ChkB_Rot.Checked = _RqRot
                 ._TB_RotSpeed.Text = _RotSpeed.ToString
                 ._B_RingCol1.BackColor = _RingCol1
                 ._B_RingCol2.BackColor = _RingCol2
@@ -2463,7 +2452,7 @@ ByVal uFlag As Integer) As Boolean
     Public Sub _DbgLog(ByVal _str As String)
 
         Using _streamWriter As New StreamWriter(_MyPath & "\Dbg.log", True, System.Text.Encoding.GetEncoding(932))
-            _streamWriter.WriteLine(_str.ToString)
+            _streamWriter.WriteLine(_str)
         End Using
 
     End Sub

@@ -76,8 +76,7 @@ Public Class _ToolStripPicture : Inherits ToolStripControlHost
 
             ' Only extensions in _ExtList or _SPIExtList get a thumbnail; any other file leaves
             ' the previous image and visibility untouched.
-            Dim _exist As Boolean = IIf(Array.IndexOf(_ExtList, _Ext) > -1 OrElse Array.IndexOf(_SPIExtList, _Ext) > -1, True, False)
-            If _exist = True Then
+            If Array.IndexOf(_ExtList, _Ext) > -1 OrElse Array.IndexOf(_SPIExtList, _Ext) > -1 Then
                 Me.OzPB.Visible = True
                 Me.OzPB.OzImageFile = _File
 
