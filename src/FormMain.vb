@@ -180,22 +180,22 @@ Public Partial Class FormMain
 
 #End Region
 #Region "Rtn"
-  Friend Sub __Tim_Exp_Tick(ByVal sender As Object, ByVal e As EventArgs)
+  Friend Sub _ShowPreview(ByVal sender As Object, ByVal e As EventArgs)
     Try
       Dim _MI As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
       ' sender is the menu item to preview under. A .lnk is resolved to its target first, so the
       ' preview uses the target's extension.
-      Dim _Ext As String = Path.GetExtension(_ClassName).ToLower
+      Dim _Ext As String = Path.GetExtension(_PVSrc).ToLower
       If _Ext = ".lnk" Then
-        Dim _Shortcut As IWshRuntimeLibrary.IWshShortcut = CType(_Shell.CreateShortcut(_ClassName), IWshRuntimeLibrary.IWshShortcut)
-        _ClassName = _Shortcut.TargetPath
-        _Ext = Path.GetExtension(_ClassName).ToLower
+        Dim _Shortcut As IWshRuntimeLibrary.IWshShortcut = CType(_Shell.CreateShortcut(_PVSrc), IWshRuntimeLibrary.IWshShortcut)
+        _PVSrc = _Shortcut.TargetPath
+        _Ext = Path.GetExtension(_PVSrc).ToLower
       End If
       ' A missing file gets no preview.
-      If Not File.Exists(_ClassName) Then
+      If Not File.Exists(_PVSrc) Then
       ElseIf Array.IndexOf(_TxtList, _Ext) > -1 Then
-        Dim _CMS As New _ToolStripText
-        _CMS.SrcFile = _ClassName
+        Dim _TST As New _ToolStripText
+        _TST.SrcFile = _PVSrc
         _MI.DropDown = New ContextMenuStrip
         CType(_MI.DropDown, ContextMenuStrip).ShowCheckMargin = False
         CType(_MI.DropDown, ContextMenuStrip).ShowImageMargin = False
@@ -206,23 +206,23 @@ Public Partial Class FormMain
         ' the item plus 10 px wide and 5 px high.
         _MI.DropDown.Width = 210
         _MI.DropDown.Height = 205
-        _MI.DropDownItems.Add(_CMS)
+        _MI.DropDownItems.Add(_TST)
         ' Refresh runs before show, and both run on the UI thread through Invoke.
         Me.Invoke(New _Dlg(AddressOf _CMS2RefreshDlg))
         Me.Invoke(New _Dlg(AddressOf _ShwCMS2Dlg))
       ElseIf Array.IndexOf(_ExtList, _Ext) > -1 OrElse Array.IndexOf(_SPIExtList, _Ext) > -1 Then
-        Dim _CMS As New _ToolStripPicture
-        _CMS.SrcFile = _ClassName
-        _CMS.PicSize = New Size(_PreviewSize, _PreviewSize)
+        Dim _TSP As New _ToolStripPicture
+        _TSP.SrcFile = _PVSrc
+        _TSP.PicSize = New Size(_PreviewSize, _PreviewSize)
         _MI.DropDown = New ContextMenuStrip
         CType(_MI.DropDown, ContextMenuStrip).ShowCheckMargin = False
         CType(_MI.DropDown, ContextMenuStrip).ShowImageMargin = False
         _MI.DropDown.AutoSize = False
         _MI.DropDown.Margin = Padding.Empty
         _MI.DropDown.Padding = Padding.Empty
-        _MI.DropDown.Width = _CMS.Width + 10
-        _MI.DropDown.Height = _CMS.Height + 5
-        _MI.DropDownItems.Add(_CMS)
+        _MI.DropDown.Width = _TSP.Width + 10
+        _MI.DropDown.Height = _TSP.Height + 5
+        _MI.DropDownItems.Add(_TSP)
         Me.Invoke(New _Dlg(AddressOf _CMS2RefreshDlg))
         Me.Invoke(New _Dlg(AddressOf _ShwCMS2Dlg))
       End If

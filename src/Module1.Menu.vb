@@ -578,8 +578,8 @@ Partial Module Module1
             ElseIf Array.IndexOf(_TxtList, _Ext) > -1 OrElse Array.IndexOf(_ExtList, _Ext) > -1 OrElse Array.IndexOf(_SPIExtList, _Ext) > -1 Then
                 _PVTxt = Array.IndexOf(_TxtList, _Ext) > -1
                 _PVFile = _Path
-                _ClassName = _Path
-                _FormMain.__Tim_Exp_Tick(_MI, EventArgs.Empty)
+                _PVSrc = _Path
+                _FormMain._ShowPreview(_MI, EventArgs.Empty)
                 _CurPVTxt = TryCast(_MI.DropDownItems(0), _ToolStripText)
                 _CurPVPic = TryCast(_MI.DropDownItems(0), _ToolStripPicture)
                 _InShow = True

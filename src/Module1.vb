@@ -49,7 +49,7 @@ Partial Module Module1
     Public Const LVM_FIRST As Integer = &H1000
     Public Const LVM_GETHEADER As Integer = 4127
     Public Const LVM_GETITEMW As Integer = 4101
-    Public Const LVM_GETTITEMCOUNT As Integer = 4100
+    Public Const LVM_GETITEMCOUNT As Integer = 4100
 
     Public Const MAX_PATH As Integer = 256
 
@@ -200,7 +200,7 @@ Partial Module Module1
     Public _PrvMI2 As String 'Up用
     Public _PrvWnd As String
     Public _PrvPrc As String
-    Public _ClassName As String
+    Public _PVSrc As String
     Public _PrvClick As String
     Public _PrvObj As String
     Public _SPIExtList() As String
@@ -579,7 +579,7 @@ Partial Module Module1
     Public Declare Function AttachThreadInput Lib "user32" Alias "AttachThreadInput" (ByVal idAttach As Integer, ByVal idAttachTo As Integer, ByVal fAttach As Boolean) As Boolean
     Public Declare Function GetCurrentThreadId Lib "kernel32" Alias "GetCurrentThreadId" () As Integer
     Public Declare Sub SwitchToThisWindow Lib "user32" Alias "SwitchToThisWindow" (ByVal hWnd As Integer, ByVal fAltTab As Boolean)
-    Public Declare Function SystemParametersInfoSet Lib "user32" Alias "SystemParametersInfoSet" (ByVal action As Integer, ByVal param As Integer, ByVal vparam As Integer, ByVal init As Integer) As Boolean
+    Public Declare Function SystemParametersInfoSet Lib "user32" Alias "SystemParametersInfoA" (ByVal action As Integer, ByVal param As Integer, ByVal vparam As Integer, ByVal init As Integer) As Boolean
 
     Public Declare Function DestroyIcon Lib "user32" (ByVal hIcon As Integer) As Boolean
 
