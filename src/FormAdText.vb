@@ -19,7 +19,7 @@ Public Class FormAdText
                 s = _TB_AddText.Text
             End If
             ' Line breaks become %Enter% so each snippet stays one line in the file.
-            s = Replace(s, vbCrLf, "%Enter%", 1, , 1)
+            s = Replace(s, vbCrLf, "%Enter%", 1, , CompareMethod.Text)
 
             ' A new snippet identical to an existing one is dropped, so nothing is saved and the
             ' menu is not refreshed. An edit overwrites its slot even if the same text exists

@@ -2,7 +2,7 @@ Imports System.Data.SQLite
 Imports System.Threading
 
 ''' <summary>
-''' One test a job of ../shared/GAPS.md, through the program's own code as it joins it.
+''' One test a job of the program, through the program's own code as it joins it.
 ''' </summary>
 Partial Public Class TalmeTiaTests
 
