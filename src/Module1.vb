@@ -2452,7 +2452,7 @@ ByVal uFlag As Integer) As Boolean
     Public Sub _DbgLog(ByVal _str As String)
 
         Using _streamWriter As New StreamWriter(_MyPath & "\Dbg.log", True, System.Text.Encoding.GetEncoding(932))
-            _streamWriter.WriteLine(_str)
+            _streamWriter.WriteLine(_str.ToString)
         End Using
 
     End Sub
